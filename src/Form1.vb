@@ -1,0 +1,94 @@
+Imports XLSLib
+
+Public Class Form1
+
+#Region "Variables - Class"
+
+    Dim th As Threading.Thread
+
+#End Region
+
+#Region "Control"
+    Private Sub BeendenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Me.Close()
+    End Sub
+
+#End Region
+
+#Region "SQL"
+
+    ''' <summary>
+    ''' Returns Nothing when Fill fails, after showing the error.
+    ''' </summary>
+    Private Function Generic_Select() As DataTable
+        Dim sqlCmd As New SqlClient.SqlCommand
+        Dim sCon As New SqlClient.SqlConnection(sConnectionString)
+        sqlCmd.Connection = sCon
+        sqlCmd.CommandTimeout = 200
+        sqlCmd.CommandText = "sp_check_mail_blversand"
+        sqlCmd.CommandType = CommandType.StoredProcedure
+        sqlCmd.CommandType = CommandType.StoredProcedure
+        Dim MyDataSet As New DataTable
+        Dim MyDataSetAdapter As New SqlClient.SqlDataAdapter(sqlCmd)
+        Try
+            ' Fill opens and closes the connection itself.
+            MyDataSetAdapter.Fill(MyDataSet)
+            Generic_Select = MyDataSet
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        Finally
+            sqlCmd.Dispose()
+            MyDataSetAdapter.Dispose()
+        End Try
+    End Function
+
+    Private Sub Get_Data()
+        Try
+            Dim f As New frmFortschritt
+            f.Show()
+            f.Refresh()
+            Dim dt As New DataTable
+            dt = Generic_Select()
+            DokList.DataSource = Nothing
+            DokList.DataSource = dt
+            DokList.DataMember = dt.TableName()
+            f.Close()
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        Finally
+
+        End Try
+
+    End Sub
+
+#End Region
+
+    Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click
+        Me.Close()
+    End Sub
+
+    Private Sub TSBtnExcelExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSBtnExcelExport.Click
+        Me.Cursor = Cursors.WaitCursor
+        Dim s As String = System.IO.Path.GetRandomFileName()
+        ' GetRandomFileName gives an 8.3 name, e.g. 12 characters; dropping the last 4 leaves the
+        ' 8-character base.
+        s = s.Substring(0, Len(s) - 4)
+        s = "h:\tssettings\" & s
+        Dim etlss As New clsXLSLib
+        etlss.Write_Excel(s, DokList.DataSource)
+        Dim ss As String = s & ".xls"
+        ' Process.Start opens the file through its association, so the .xls extension must be on
+        ' before it runs.
+        Rename(s, ss)
+        Process.Start(ss)
+        Me.Cursor = Cursors.Default
+    End Sub
+
+    Private Sub ToolStripButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton2.Click
+        ' Background thread, so a load still running does not keep the process alive after the
+        ' form closes.
+        th = New Threading.Thread(AddressOf Get_Data)
+        th.IsBackground = True
+        th.Start()
+    End Sub
+End Class
