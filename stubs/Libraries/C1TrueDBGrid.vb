@@ -7,8 +7,6 @@ Namespace C1.Win.C1TrueDBGrid
     Public Class C1TrueDBGrid
         Inherits DataGridView
 
-        Private mAllowSort As Boolean = True
-
         Public Sub New()
             ' The grid neither adds nor deletes rows unless the form allows it.
             AllowUserToAddRows = False
@@ -33,26 +31,13 @@ Namespace C1.Win.C1TrueDBGrid
             End Set
         End Property
 
-        Public Property AllowSort As Boolean
-            Get
-                Return mAllowSort
-            End Get
-            Set(ByVal value As Boolean)
-                mAllowSort = value
-                For Each column As DataGridViewColumn In Columns
-                    column.SortMode = ColumnSortMode
-                Next
-            End Set
-        End Property
-
-        Private ReadOnly Property ColumnSortMode As DataGridViewColumnSortMode
-            Get
-                Return If(mAllowSort, DataGridViewColumnSortMode.Automatic, DataGridViewColumnSortMode.NotSortable)
-            End Get
-        End Property
+        ''' <summary>
+        ''' Whether a click on a column header sorts; applies to the columns that binding adds.
+        ''' </summary>
+        Public Property AllowSort As Boolean = True
 
         Protected Overrides Sub OnColumnAdded(ByVal e As DataGridViewColumnEventArgs)
-            e.Column.SortMode = ColumnSortMode
+            e.Column.SortMode = If(AllowSort, DataGridViewColumnSortMode.Automatic, DataGridViewColumnSortMode.NotSortable)
             MyBase.OnColumnAdded(e)
         End Sub
 
