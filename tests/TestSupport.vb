@@ -13,7 +13,6 @@ Friend Module TestSupport
     Public ReadOnly CurrentUser As String = WindowsIdentity.GetCurrent().Name.Split("\"c).Last()
     Public ReadOnly DataFolder As String = Path.Combine(Path.GetTempPath(), "BLAushaendigungen.Tests." & Process.GetCurrentProcess().Id)
     Private server As SqlServerStandIn
-    Private port As Integer
 
     ''' <summary>
     ''' Starts a stand-in on first use, on a free port, serving DataFolder; returns its connection string.
@@ -21,14 +20,10 @@ Friend Module TestSupport
     Public Function Database() As String
         If server Is Nothing Then
             Directory.CreateDirectory(DataFolder)
-            Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-            probe.Start()
-            port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
-            probe.Stop()
-            server = New SqlServerStandIn(port, DataFolder)
+            server = New SqlServerStandIn(0, DataFolder)
             server.Start()
         End If
-        Return "Data Source=127.0.0.1," & port & ";User ID=test;Password=test"
+        Return "Data Source=127.0.0.1," & server.Port & ";User ID=test;Password=test"
     End Function
 
     Public Sub WriteProcedure(ByVal name As String, ByVal ParamArray lines() As String)

@@ -19,6 +19,15 @@ Public Class SqlServerStandIn
         Me.dataFolder = dataFolder
     End Sub
 
+    ''' <summary>
+    ''' The port it listens on, once started (the one the system chose for port 0).
+    ''' </summary>
+    Public ReadOnly Property Port As Integer
+        Get
+            Return CType(listener.LocalEndpoint, IPEndPoint).Port
+        End Get
+    End Property
+
     Public Shared Sub Main(ByVal args() As String)
         Dim server As New SqlServerStandIn(CInt(args(0)), args(1))
         server.Start()
