@@ -44,15 +44,25 @@ Public Class Form1
 
     Private Sub Get_Data()
         Try
-            Dim f As New frmFortschritt
-            f.Show()
-            f.Refresh()
+            ' Get_Data runs on its own thread: the windows are made and changed on the form's
+            ' thread, through Invoke (at the end through the wait window, which stays open should
+            ' this form close during the query); only the query runs here.
+            Dim f As frmFortschritt = Nothing
+            Me.Invoke(New MethodInvoker(Sub()
+                                            f = New frmFortschritt
+                                            f.Show()
+                                            f.Refresh()
+                                        End Sub))
             Dim dt As New DataTable
             dt = Generic_Select()
-            DokList.DataSource = Nothing
-            DokList.DataSource = dt
-            DokList.DataMember = dt.TableName()
-            f.Close()
+            f.Invoke(New MethodInvoker(Sub()
+                                           DokList.DataSource = Nothing
+                                           If dt IsNot Nothing Then
+                                               DokList.DataSource = dt
+                                               DokList.DataMember = dt.TableName()
+                                           End If
+                                           f.Close()
+                                       End Sub))
         Catch ex As Exception
             MsgBox(ex.Message)
         Finally

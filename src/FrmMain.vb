@@ -81,7 +81,7 @@ Public Class FrmMain
         If Not File.Exists(Application.StartupPath & "\users.xml") Then
             MsgBox("User-Datenbank ist nicht vorhanden und wird neu erstellt", MsgBoxStyle.Critical)
             Dim result As String = InputBox("Geben Sie das Passwort ein:")
-            If result <> "selbstanzeigen" Then Return False
+            If result <> sUserPasswort Then Return False
 
 
             create_usertable(sUser)
@@ -91,7 +91,7 @@ Public Class FrmMain
 
             Userdata.ReadXml(Application.StartupPath & "\users.xml")
             For Each row As DataRow In Userdata.Tables(0).Rows
-                row(0) = Crypto.DecryptText(row(0).ToString, "Selbstanzeigen")
+                row(0) = Crypto.DecryptText(row(0).ToString, sUserSchluessel)
             Next
             userrechte = -1
             For Each row As DataRow In Userdata.Tables(0).Rows
@@ -135,7 +135,7 @@ Public Class FrmMain
         dsUsers.Tables(0).Columns.Add("Rolle")
         dsUsers.Tables(0).Columns.Add("BELTATRA_MA_Nr")
         Dim row As DataRow = dsUsers.Tables(0).NewRow
-        row(0) = Crypto.EncryptText(username, "Selbstanzeigen")
+        row(0) = Crypto.EncryptText(username, sUserSchluessel)
         row(1) = 1
         row(2) = 0
         dsUsers.Tables(0).Rows.Add(row)

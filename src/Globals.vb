@@ -6,6 +6,8 @@ Public Module Globals
     Public Spalten As New DataTable
     Public conn As New edokadb.clsConnectionProvider
     Public sConnectionString As String
+    Public sUserPasswort As String
+    Public sUserSchluessel As String
     Public fMehrfachdruck As frmMehrfachdruck
     Public Userdata As New DataSet
     Public Mitarbeiternr As Integer

@@ -10,14 +10,14 @@ Public Class frmBenutzer
         For Each i_dr As DataRow In Userdata.Tables(0).Rows
             ' Names are encrypted in place only so the file stores them encrypted. They are
             ' decrypted again after reloading.
-            i_dr.Item(0) = Crypto.EncryptText(i_dr.Item(0).ToString, "Selbstanzeigen")
+            i_dr.Item(0) = Crypto.EncryptText(i_dr.Item(0).ToString, sUserSchluessel)
         Next
         Userdata.WriteXml(Application.StartupPath & "\users.xml")
         ' Reloading builds a new table, so the grid is unbound and rebound to it below.
         Userdata.Tables().Clear()
         Userdata.ReadXml(Application.StartupPath & "\users.xml")
         For Each i_dr As DataRow In Userdata.Tables(0).Rows
-            i_dr.Item(0) = Crypto.DecryptText(i_dr.Item(0).ToString, "Selbstanzeigen")
+            i_dr.Item(0) = Crypto.DecryptText(i_dr.Item(0).ToString, sUserSchluessel)
         Next
         DokList.DataSource = Nothing
         DokList.DataSource = Userdata.Tables(0)

@@ -13,8 +13,11 @@ Public Class DataTests
         Dim search As New Form1
         search.Show()
         Dim waitWindows As Integer = Application.OpenForms.OfType(Of frmFortschritt)().Count()
+        Dim fromOtherThread As Boolean = False
+        AddHandler Grid(search).DataSourceChanged, Sub() fromOtherThread = fromOtherThread Or Grid(search).InvokeRequired
         ToolButton(search, "Daten aufbereiten").PerformClick()
         Assert.True(WaitFor(Function() Grid(search).Rows.Count = 2))
+        Assert.False(fromOtherThread)
         Assert.True(WaitFor(Function() Application.OpenForms.OfType(Of frmFortschritt)().Count() = waitWindows))
         Return search
     End Function
@@ -37,8 +40,9 @@ Public Class DataTests
             ToolButton(search, "Daten aufbereiten").PerformClick()
             Assert.True(WaitFor(Function() dialogs.Messages.Count > 0))
             Assert.StartsWith("Could not find stored procedure 'sp_check_mail_blversand'.", dialogs.Messages(0))
-            ' Get_Data goes on with no table, and its own message follows.
-            WaitFor(Function() dialogs.Messages.Count = 2)
+            ' The wait window, open during the load, belongs to the form's thread.
+            Assert.False(Application.OpenForms.OfType(Of frmFortschritt)().Single().InvokeRequired)
+            WaitFor(Function() Not Application.OpenForms.OfType(Of frmFortschritt)().Any())
         End Using
         search.Close()
     End Sub

@@ -23,6 +23,21 @@ Public Class StartTests
         Assert.Equal(CurrentUser, Crypto.DecryptText(user.Element("TGNummer").Value, "Selbstanzeigen"))
         Assert.Equal("1", user.Element("Rolle").Value)
         Assert.Equal("0", user.Element("BELTATRA_MA_Nr").Value)
+
+        ' The password and the key are those that Parameters.XML sets.
+        Dim parametersFile As String = Path.Combine(Application.StartupPath, "Parameters.XML")
+        Dim parameters As String = File.ReadAllText(parametersFile)
+        Try
+            File.WriteAllText(parametersFile, parameters.Replace(">selbstanzeigen<", ">anders<").Replace(">Selbstanzeigen<", ">Schluessel<"))
+            File.Delete(UsersFile)
+            Using dialogs As New DialogAnswerer("anders")
+                StartMain()
+            End Using
+            user = XDocument.Load(UsersFile).Root.Element("Users")
+            Assert.Equal(CurrentUser, Crypto.DecryptText(user.Element("TGNummer").Value, "Schluessel"))
+        Finally
+            File.WriteAllText(parametersFile, parameters)
+        End Try
     End Sub
 
     <Theory>
