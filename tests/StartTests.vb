@@ -25,10 +25,9 @@ Public Class StartTests
         Assert.Equal("0", user.Element("BELTATRA_MA_Nr").Value)
 
         ' The password and the key are those that Parameters.XML sets.
-        Dim parametersFile As String = Path.Combine(Application.StartupPath, "Parameters.XML")
-        Dim parameters As String = File.ReadAllText(parametersFile)
+        Dim parameters As String = File.ReadAllText(ParametersFile)
         Try
-            File.WriteAllText(parametersFile, parameters.Replace(">selbstanzeigen<", ">anders<").Replace(">Selbstanzeigen<", ">Schluessel<"))
+            File.WriteAllText(ParametersFile, parameters.Replace(">selbstanzeigen<", ">anders<").Replace(">Selbstanzeigen<", ">Schluessel<"))
             File.Delete(UsersFile)
             Using dialogs As New DialogAnswerer("anders")
                 StartMain()
@@ -36,7 +35,7 @@ Public Class StartTests
             user = XDocument.Load(UsersFile).Root.Element("Users")
             Assert.Equal(CurrentUser, Crypto.DecryptText(user.Element("TGNummer").Value, "Schluessel"))
         Finally
-            File.WriteAllText(parametersFile, parameters)
+            File.WriteAllText(ParametersFile, parameters)
         End Try
     End Sub
 
@@ -50,7 +49,7 @@ Public Class StartTests
         Assert.Single(main.MdiChildren.OfType(Of Form1)())
         Assert.Equal(administration, main.MainMenuStrip.Items("BenutzerverwaltungToolStripMenuItem").Available)
         Assert.Equal(7, Globals.Mitarbeiternr)
-        Dim parameters As XElement = XDocument.Load(Path.Combine(Application.StartupPath, "Parameters.XML")).Root
+        Dim parameters As XElement = XDocument.Load(ParametersFile).Root
         Assert.Equal(parameters.Element("ConnectionString").Value, conn.scoDBConnection.ConnectionString)
         Assert.Equal(CInt(parameters.Element("Packagegroesse").Value), Globals.Packagegroesse)
         Assert.Equal(CInt(parameters.Element("DelayTime").Value), Globals.DelayTime)

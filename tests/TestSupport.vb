@@ -10,6 +10,7 @@ Imports System.Threading
 ''' </summary>
 Friend Module TestSupport
     Public ReadOnly UsersFile As String = Path.Combine(Application.StartupPath, "users.xml")
+    Public ReadOnly ParametersFile As String = Path.Combine(Application.StartupPath, "Parameters.XML")
     Public ReadOnly CurrentUser As String = WindowsIdentity.GetCurrent().Name.Split("\"c).Last()
     Public ReadOnly DataFolder As String = Path.Combine(Path.GetTempPath(), "BLAushaendigungen.Tests." & Process.GetCurrentProcess().Id)
     Private server As SqlServerStandIn
