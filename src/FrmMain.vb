@@ -35,13 +35,6 @@ Public Class FrmMain
 
         BringToFront()
 
-        Try
-        Catch exc As Exception
-        Finally
-            Dim a() As String = Nothing
-
-        End Try
-
     End Sub
 
 
