@@ -58,9 +58,9 @@ Public Class FrmMain
             End If
             Call Get_Params()
 
-            Dim neuesDetilfenster As New Form1
-            neuesDetilfenster.MdiParent = Me
-            neuesDetilfenster.Show()
+            Dim neuesDetailfenster As New Form1
+            neuesDetailfenster.MdiParent = Me
+            neuesDetailfenster.Show()
 
 
         End If
@@ -145,9 +145,9 @@ Public Class FrmMain
 
     Private Sub NeuesDetailfensterToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NeuesDetailfensterToolStripMenuItem.Click
 
-        Dim neuesDetilfenster As New Form1
-        neuesDetilfenster.MdiParent = Me
-        neuesDetilfenster.Show()
+        Dim neuesDetailfenster As New Form1
+        neuesDetailfenster.MdiParent = Me
+        neuesDetailfenster.Show()
 
     End Sub
 
