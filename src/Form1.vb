@@ -27,7 +27,6 @@ Public Class Form1
         sqlCmd.CommandTimeout = 200
         sqlCmd.CommandText = "sp_check_mail_blversand"
         sqlCmd.CommandType = CommandType.StoredProcedure
-        sqlCmd.CommandType = CommandType.StoredProcedure
         Dim MyDataSet As New DataTable
         Dim MyDataSetAdapter As New SqlClient.SqlDataAdapter(sqlCmd)
         Try
