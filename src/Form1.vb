@@ -27,17 +27,17 @@ Public Class Form1
         sqlCmd.CommandTimeout = 200
         sqlCmd.CommandText = "sp_check_mail_blversand"
         sqlCmd.CommandType = CommandType.StoredProcedure
-        Dim MyDataSet As New DataTable
-        Dim MyDataSetAdapter As New SqlClient.SqlDataAdapter(sqlCmd)
+        Dim MyDataTable As New DataTable
+        Dim MyDataAdapter As New SqlClient.SqlDataAdapter(sqlCmd)
         Try
             ' Fill opens and closes the connection itself.
-            MyDataSetAdapter.Fill(MyDataSet)
-            Generic_Select = MyDataSet
+            MyDataAdapter.Fill(MyDataTable)
+            Generic_Select = MyDataTable
         Catch ex As Exception
             MsgBox(ex.Message)
         Finally
             sqlCmd.Dispose()
-            MyDataSetAdapter.Dispose()
+            MyDataAdapter.Dispose()
         End Try
     End Function
 
