@@ -52,8 +52,7 @@ Public Class Form1
                                             f.Show()
                                             f.Refresh()
                                         End Sub))
-            Dim dt As New DataTable
-            dt = Generic_Select()
+            Dim dt As DataTable = Generic_Select()
             f.Invoke(New MethodInvoker(Sub()
                                            DokList.DataSource = Nothing
                                            If dt IsNot Nothing Then
