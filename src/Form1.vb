@@ -77,18 +77,18 @@ Public Class Form1
 
     Private Sub TSBtnExcelExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSBtnExcelExport.Click
         Me.Cursor = Cursors.WaitCursor
-        Dim s As String = System.IO.Path.GetRandomFileName()
+        Dim sDatei As String = System.IO.Path.GetRandomFileName()
         ' GetRandomFileName gives an 8.3 name, e.g. 12 characters; dropping the last 4 leaves the
         ' 8-character base.
-        s = s.Substring(0, Len(s) - 4)
-        s = "h:\tssettings\" & s
-        Dim etlss As New clsXLSLib
-        etlss.Write_Excel(s, DokList.DataSource)
-        Dim ss As String = s & ".xls"
+        sDatei = sDatei.Substring(0, Len(sDatei) - 4)
+        sDatei = "h:\tssettings\" & sDatei
+        Dim xls As New clsXLSLib
+        xls.Write_Excel(sDatei, DokList.DataSource)
+        Dim sXlsDatei As String = sDatei & ".xls"
         ' Process.Start opens the file through its association, so the .xls extension must be on
         ' before it runs.
-        Rename(s, ss)
-        Process.Start(ss)
+        Rename(sDatei, sXlsDatei)
+        Process.Start(sXlsDatei)
         Me.Cursor = Cursors.Default
     End Sub
 
