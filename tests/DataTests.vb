@@ -2,8 +2,7 @@ Imports System.ComponentModel
 Imports NPOI.HSSF.UserModel
 
 ''' <summary>
-''' Jobs 2, 3 and 6: the data from SQL Server (its stand-in), the Excel export and the column
-''' settings.
+''' The data from SQL Server (its stand-in), the Excel export and the column settings.
 ''' </summary>
 Public Class DataTests
 

@@ -1,7 +1,7 @@
 Imports System.Xml.Linq
 
 ''' <summary>
-''' Jobs 1 and 4: the start with its user check, the search windows and closing.
+''' The start with its user check, the search windows and closing.
 ''' </summary>
 Public Class StartTests
 

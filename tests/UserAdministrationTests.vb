@@ -1,7 +1,7 @@
 Imports System.Xml.Linq
 
 ''' <summary>
-''' Job 5: the user administration lists, edits and saves users.xml.
+''' The user administration lists, edits and saves users.xml.
 ''' </summary>
 Public Class UserAdministrationTests
 
